@@ -2,7 +2,7 @@ Public Class FormTrace
    ''' <summary>
    ''' The level of each line in ListBoxLog, in the same order: 0 Tx, -1 information, 1 error.
    ''' </summary>
-   Private ReadOnly levels As New List(Of Integer)
+   Friend ReadOnly levels As New List(Of Integer)
 
    ''' <summary>
    ''' Keeps the line whether the window is shown or not, so the trace holds every line since the

@@ -147,13 +147,20 @@ Namespace System.Windows.Forms.DataVisualization.Charting
          Dim xStep = If(area.AxisX.Interval > 0, area.AxisX.Interval, (xMax - xMin) / 10)
          Dim yStep = If(area.AxisY.Interval > 0, area.AxisY.Interval, (yMax - yMin) / 10)
          Using xPen As New Pen(area.AxisX.MajorGrid.LineColor), yPen As New Pen(area.AxisY.MajorGrid.LineColor)
+            ' Labels go on every line that leaves them 40 pixels apart.
+            Dim xLabels = CInt(Math.Ceiling(40 / (toX(xMin + xStep) - toX(xMin))))
+            Dim yLabels = CInt(Math.Ceiling(40 / (toY(yMin) - toY(yMin + yStep))))
+            Dim line As Integer = 0
             For x As Double = xMin To xMax + xStep / 1000 Step xStep
                g.DrawLine(xPen, toX(x), plot.Top, toX(x), plot.Bottom)
-               g.DrawString(x.ToString("G6"), Font, Brushes.Black, toX(x) - 8, plot.Bottom + 2)
+               If line Mod xLabels = 0 Then g.DrawString(x.ToString("G6"), Font, Brushes.Black, toX(x) - 8, plot.Bottom + 2)
+               line += 1
             Next
+            line = 0
             For y As Double = yMin To yMax + yStep / 1000 Step yStep
                g.DrawLine(yPen, plot.Left, toY(y), plot.Right, toY(y))
-               g.DrawString(y.ToString("G6"), Font, Brushes.Black, 2, toY(y) - 6)
+               If line Mod yLabels = 0 Then g.DrawString(y.ToString("G6"), Font, Brushes.Black, 2, toY(y) - 6)
+               line += 1
             Next
          End Using
          g.DrawRectangle(Pens.Black, plot)
