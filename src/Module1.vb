@@ -3,7 +3,13 @@ Imports System.Text
 Module comms
 Public MsgTimeout As Integer = 0
 
+''' <summary>
+''' Loads the CRC tables and starts from an empty receive buffer.
+''' </summary>
 Public Sub Init()
+    InitCRC16()
+    rxbuf = ""
+    bMsgReceived = False
 End Sub
 ''' <summary>
 ''' Appends serial text to rxbuf until its length matches the reply expected for the function code

@@ -246,6 +246,18 @@ Public Class JobTests
    End Sub
 
    <Test>
+   Public Sub RequestsCarryTheFunctionOfTheirRegisterRangeAndAValidCrc()
+      Dim frame = Function(request As String) String.Join(" ", System.Text.Encoding.Default.GetBytes(request).Select(Function(b) b.ToString("X2")))
+
+      Assert.AreEqual("01 03 01 F4 00 01 C4 04", frame(comms.Read_Register(500)))
+      Assert.AreEqual("01 04 01 90 00 01 30 1B", frame(comms.Read_Register(400)))
+      Assert.AreEqual("01 02 00 FA 00 01 99 FB", frame(comms.Read_Register(250)))
+      Assert.AreEqual("01 01 00 32 00 01 5C 05", frame(comms.Read_Register(50)))
+      Assert.AreEqual("01 06 01 F4 00 7B 89 E7", frame(comms.Write_register(500, 123)))
+      Assert.AreEqual("01 05 00 32 FF 00 2D F5", frame(comms.Write_register(50, 1)))
+   End Sub
+
+   <Test>
    Public Sub AboutShowsTheNameAndVersionAndClosesWithOK()
       program = StartProgram(Ini(Template))
       Dim shown As String = ""
