@@ -11,7 +11,11 @@ Public Class FormTrace
    Public Sub Addlog(ByVal text As String, ByVal level As Integer)
       levels.Add(level)
       ListBoxLog.Items.Add(text)
-      If Visible Then ListBoxLog.TopIndex = ListBoxLog.Items.Count - 1
+      ShowLastLine()
+   End Sub
+
+   Private Sub ShowLastLine() Handles Me.VisibleChanged
+      If Visible AndAlso ListBoxLog.Items.Count > 0 Then ListBoxLog.TopIndex = ListBoxLog.Items.Count - 1
    End Sub
 
    Private Sub ListBoxLog_DrawItem(sender As Object, e As DrawItemEventArgs) Handles ListBoxLog.DrawItem
@@ -27,10 +31,6 @@ Public Class FormTrace
             colour = Color.Black
       End Select
       TextRenderer.DrawText(e.Graphics, ListBoxLog.Items(e.Index), e.Font, e.Bounds, colour, TextFormatFlags.Left)
-   End Sub
-
-   Private Sub FormTrace_VisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged
-      If Visible AndAlso ListBoxLog.Items.Count > 0 Then ListBoxLog.TopIndex = ListBoxLog.Items.Count - 1
    End Sub
 
    Private Sub FormTrace_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing

@@ -78,10 +78,6 @@ Public Class Harness
       Return True
    End Function
 
-   Public Shared Sub Pause(ms As Integer)
-      WaitUntil(Function() False, ms)
-   End Sub
-
    ''' <summary>
    ''' An ini holding the stand-in's port, the given template and any further lines.
    ''' </summary>
