@@ -683,7 +683,7 @@ Partial Class Form1
       '
       'SaveFileDialog1
       '
-      Me.SaveFileDialog1.Filter = """Text files (*.txt)|*.txt|All files (*.*)|*.*"""
+      Me.SaveFileDialog1.Filter = "Text files (*.txt)|*.txt|All files (*.*)|*.*"
       '
       'TimerSettle
       '

@@ -125,8 +125,7 @@ Public Class Form1
    Sub Device_Receive_Data(ByVal sender As System.Object, ByVal e As System.IO.Ports.SerialDataReceivedEventArgs)
       Try
          If comms.bRxInProgress = False Then
-            ' If a throw happens before the flag is reset, it stays set until OpenComPort clears
-            ' it.
+            ' A throw before the flag is reset clears it in the Catch.
             comms.bRxInProgress = True
             Dim byteCount As Integer
             byteCount = DeviceSerialPort.BytesToRead()
@@ -138,6 +137,7 @@ Public Class Form1
             comms.bRxInProgress = False
          End If
       Catch ex As Exception
+         comms.bRxInProgress = False
       End Try
    End Sub
 
@@ -185,6 +185,7 @@ Public Class Form1
          End Select
 
          DeviceSerialPort.Handshake = Handshake.None
+         RemoveHandler DeviceSerialPort.DataReceived, AddressOf Device_Receive_Data
          AddHandler DeviceSerialPort.DataReceived, AddressOf Device_Receive_Data
          DeviceSerialPort.Open()
          Do Until DeviceSerialPort.IsOpen = True
@@ -255,11 +256,9 @@ Public Class Form1
             gui_template = JsonConvert.DeserializeObject(Of JsonRootobject)(str)
             LabelJsconVersion.Text = "JSON:" + gui_template.name
             ' number at end of json template name is the minimum fw version that the template will work with
-            If CheckBoxOnline.Checked Then
-               ' The last three characters of the template name must be digits. If they are not,
-               ' the conversion throws and the outer Catch ends the load, so the tree is not
-               ' rebuilt. Register 820 is the firmware version shown after " V" on the product
-               ' label.
+            If CheckBoxOnline.Checked AndAlso IsNumeric(Strings.Right(gui_template.name, 3)) Then
+               ' A name that does not end in a number is not checked. Register 820 is the firmware
+               ' version shown after " V" on the product label.
                Dim ver As Integer = Strings.Right(gui_template.name, 3)
                If params(820) > ver Then
                   MessageBox.Show("Json Template used is for an older version of product firmware. Check online for the latest templates.",
@@ -516,7 +515,7 @@ Public Class Form1
                                  If gui_template.Group(json_Group).Point(idx).Calculate.scaling = "10" Then
                                     .Text = d.UIntValue / 10
                                  Else
-                                    .Text = d.IntValue
+                                    .Text = d.UIntValue
                                  End If
                            End Select
                         End With
@@ -725,22 +724,31 @@ Public Class Form1
    End Sub
    Private Sub Read_Device_Config()
       Dim count As Integer = 0
+      Dim bApplicationTooLarge As Boolean = False
       Try
          WaitForTransactions()
          For i As Integer = 0 To gui_template.Group.Count - 1
             If (Strings.Left(gui_template.Group(i).name, 3) = "###") Then Continue For
             For j As Integer = 0 To gui_template.Group(i).Point.Count - 1
                If Strings.Left(gui_template.Group(i).Point(j).name, 4) = "#sh#" Then Continue For
-               ' Addresses 1000 to 1199 are never read here. The counter stops at 199.
+               ' Addresses 1000 to 1199 are never read here. The counter stops at 490, as in
+               ' DownloadConfig.
                If (gui_template.Group(i).Point(j).Address.index < 1000 Or gui_template.Group(i).Point(j).Address.index >= 1200) Then
                   Select Case gui_template.Group(i).Point(j).Type
                      Case "SetEnum", "SetValue"
                         transaction_queue(count) = Read_Register(gui_template.Group(i).Point(j).Address.index)
-                        If count < 199 Then count += 1
+                        If count < 490 Then
+                           count += 1
+                        Else
+                           bApplicationTooLarge = True
+                        End If
                   End Select
                End If
             Next j
          Next i
+         If bApplicationTooLarge = True Then
+            MsgBox("Insufficient transaction queue size " & count)
+         End If
          If count > 0 Then
             'store message for polling
             transaction_queue(count) = ""
@@ -797,8 +805,7 @@ Public Class Form1
          Dim str As String
          str = JsonConvert.SerializeObject(gui_template)
          SaveFileDialog1.Filter = "Json files (*.json)|*.json"
-         SaveFileDialog1.ShowDialog()
-         If SaveFileDialog1.FileName <> "" Then
+         If SaveFileDialog1.ShowDialog() = DialogResult.OK Then
             Dim data As New StreamWriter(SaveFileDialog1.FileName, False)
             data.WriteLine(str)
             data.Close()
@@ -985,6 +992,7 @@ Public Class Form1
          ButtonPersist.Enabled = True
          ButtonPersist.BackColor = Color.LightGreen
          ButtonDefaults.Enabled = True
+         ButtonConnect.Enabled = True
          CheckBoxOnline.ForeColor = Color.Green
          TreeView1.BackColor = SystemColors.Window
          Panel1.BackColor = SystemColors.Window

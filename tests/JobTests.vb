@@ -161,6 +161,12 @@ Public Class JobTests
       AnswerFile(saved)
       program.ButtonSaveConfig.PerformClick()
       Assert.That(File.ReadAllText(saved), Does.Contain("""presentValue"":""0000006F""").And.Contain("""presentValue"":""000001BC"""))
+      ' Saving again and cancelling the file dialog leaves the saved file as it was.
+      DeviceSet("500=222")
+      Answer(Function(f) f.GetType().Assembly Is GetType(Form).Assembly,
+             Sub(dialog) dialog.Controls.OfType(Of Button)().First(Function(b) b.Text = "Cancel").PerformClick())
+      program.ButtonSaveConfig.PerformClick()
+      Assert.That(File.ReadAllText(saved), Does.Contain("""presentValue"":""0000006F"""))
       StopProgram()
 
       program = StartProgram(Ini(Template))
